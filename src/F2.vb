@@ -2,7 +2,7 @@ Public Class F2
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' Only assigns T1Mode; the dialog stays open until Escape, Enter or Cancel.
-        M1.T1Mode = 200
+        M1.T1Mode = 300
     End Sub
 
     Private Sub F2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
