@@ -157,7 +157,7 @@ Module M1
                         BlockPortOpenMSG = True
                         If .BytesToRead > 0 Then
                             sp1tx = .ReadExisting()
-                            Dim bs() As Byte = System.Text.Encoding.Default.GetBytes(sp1tx)
+                            Dim bs() As Byte = .Encoding.GetBytes(sp1tx)
                             Dim i As Integer
                             For i = 0 To bs.Length - 1
                                 ' Frames use SLIP-style escaping. 0xC0 closes a frame, 0xDB marks
@@ -180,13 +180,13 @@ Module M1
                                     If UART.EscapeReceived = True Then
                                         UART.EscapeReceived = False
                                         If bs(i) = 220 Then
-                                            UART.Count += 1
                                             ReDim Preserve UART.Bytes(UART.Count)
                                             UART.Bytes(UART.Count) = 192
-                                        ElseIf bs(i) = 221 Then
                                             UART.Count += 1
+                                        ElseIf bs(i) = 221 Then
                                             ReDim Preserve UART.Bytes(UART.Count)
                                             UART.Bytes(UART.Count) = 219
+                                            UART.Count += 1
                                         End If
                                     Else
                                         ReDim Preserve UART.Bytes(UART.Count)
@@ -328,13 +328,13 @@ Module M1
                             Case 4
                                 ESPd.Data(2) = 4
                         End Select
-                        ' Flash size goes into the high nibble of byte 3, as index × 0x10, for
-                        ' indexes 0–5.
+                        ' Flash size goes into the high nibble of byte 3 as the code ESPOpenFile
+                        ' reads back for that index: 2Mb (index 0) is code 1, 4Mb (index 1) code 0.
                         Select Case .ComboFlashSize.SelectedIndex
                             Case 0
-                                ESPd.Data(3) = &H0
-                            Case 1
                                 ESPd.Data(3) = &H10
+                            Case 1
+                                ESPd.Data(3) = &H0
                             Case 2
                                 ESPd.Data(3) = &H20
                             Case 3
@@ -476,7 +476,8 @@ Module M1
                 ESPd.BlockNumber = 0
 
             Case 13 'Download siize and BLOCKS 
-                ' 26-byte request framed by C0 at both ends. Byte 2 is the code case 14 waits for
+                ' 26-byte request framed by C0 at both ends, escaped before it is written (a
+                ' size or count may hold C0 or DB). Byte 2 is the code case 14 waits for
                 ' in the reply. Bytes 9–12 hold the total size, 13–16 the block count and 17–20
                 ' the block size, each little-endian.
                 Dim bp(25) As Byte
@@ -507,6 +508,7 @@ Module M1
                 bp(23) = 0
                 bp(24) = 0
                 bp(25) = &HC0
+                bp = ReCoderByte(bp)
                 T1Mode = 14
                 T1Tick = 0
                 ESPd.CodeReturn = 0

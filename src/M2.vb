@@ -910,7 +910,7 @@ Module M2
 
         ' The last block is clipped to the end of the file. Example: DataSize 3000, DataOffset
         ' 2048, Data1Block 1024 gives limit 3071. That becomes limit 2999 and Data1Block 952.
-        If limit > ESPd.DataSize Then
+        If limit >= ESPd.DataSize Then
             limit = ESPd.DataSize - 1
             ESPd.Data1Block = ESPd.DataSize - ESPd.DataOffset
         End If
