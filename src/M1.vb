@@ -305,8 +305,9 @@ Module M1
                         MsgBox("Loading file is not correct. Lenght file error.", MsgBoxStyle.Critical, "Warning!")
                         Return
                     End If
-                    ' ESPOpenFile must return -1 for the image to be accepted.
-                    If ESPOpenFile(ESPd.OpenFile, True) <> -1 Then
+                    ' ESPOpenFile must return -1 for the image to be accepted. It only checks the
+                    ' header here, so the choices in F1 stay and are patched in below.
+                    If ESPOpenFile(ESPd.OpenFile, False) <> -1 Then
                         T1Mode = 0
                         MsgBox("Loading file is not correct. Error data.", MsgBoxStyle.Critical, "Warning!")
                         Return

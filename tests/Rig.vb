@@ -14,6 +14,8 @@ Module Rig
     Friend Boxes As New List(Of String)
     Friend Files As New Queue(Of String)
     Friend Dialogs As New Queue(Of Action(Of Form))
+    ''' <summary>The tests' files. It holds no pictures: Mono's file dialog can deadlock making thumbnails.</summary>
+    Friend ReadOnly Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "espprog-tests")).FullName
     Private Work As New BlockingCollection(Of Action)
     Private Answerer As Windows.Forms.Timer
 
@@ -94,6 +96,8 @@ Module Rig
             M4.SetStart = False
             f.Show()
             f.Timer1.Enabled = False
+            f.OFD.InitialDirectory = Folder
+            f.SFD.InitialDirectory = Folder
         End If
         Return f
     End Function
@@ -130,7 +134,7 @@ Module Rig
         Dim d(length - 1) As Byte
         For i As Integer = 0 To length - 1 : d(i) = CByte((i * 7 + i \ 256) Mod 256) : Next
         d(0) = &HE9 : d(1) = 1 : d(2) = mode : d(3) = CByte(header)
-        Dim name As String = IO.Path.Combine(IO.Path.GetTempPath(), "espprog-" & length & "-" & Hex(header) & "-" & mode & ".bin")
+        Dim name As String = IO.Path.Combine(Folder, "image-" & length & "-" & Hex(header) & "-" & mode & ".bin")
         IO.File.WriteAllBytes(name, d)
         Return name
     End Function

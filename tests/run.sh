@@ -5,4 +5,4 @@ set -e
 cd "$(dirname "$0")/.."
 dotnet build -nologo -v q tests/ESPProg.Tests.vbproj
 packages=$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: //')
-bash stubs/start.sh mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/ESPProg.Tests.dll
+bash stubs/start.sh mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/ESPProg.Tests.dll "$@"
