@@ -23,7 +23,6 @@ Public Class MainWindowTests
         OnUi(Sub()
                  Dim f As F1 = Program(fresh:=True)
                  Dim name As String = Image(300, &H3F, 1)
-                 Forms.F21.CBox1.Text = "ZECEA400005EA999999"
                  f.ChRememberFile.Checked = True
                  Choose(name)
                  f.ComPort.SelectedIndex = f.ComPort.Items.Count - 1
@@ -31,6 +30,9 @@ Public Class MainWindowTests
                  f.ComboFlashSize.SelectedIndex = 2
                  f.ComboFlashSpeed.SelectedIndex = 1
                  f.ChSingle.Checked = True
+                 ' F21's timer closes the hidden terminal while the port is closed, and the next
+                 ' instance starts empty: the terminal's text is set just before the last change.
+                 Forms.F21.CBox1.Text = "ZECEA400005EA999999"
                  f.ChProgSet.Checked = True
                  ESPd.OpenFile = ""
 

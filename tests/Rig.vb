@@ -165,8 +165,13 @@ Module Rig
         Process.Start("pkill", "-" & signal & " -f EspModule.exe").WaitForExit()
     End Sub
 
-    ''' <summary>Raises a key press on a form, as the keyboard does with KeyPreview on.</summary>
+    ''' <summary>Raises an event on a control as Windows Forms does, through its On... method.</summary>
+    Sub Raise(ByVal target As Control, ByVal method As String, ByVal args As EventArgs)
+        target.GetType().GetMethod(method, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(target, {args})
+    End Sub
+
+    ''' <summary>A key pressed on a form, as the keyboard gives it with KeyPreview on.</summary>
     Sub Press(ByVal f As Form, ByVal key As Keys)
-        f.GetType().GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {New KeyPressEventArgs(ChrW(key))})
+        Raise(f, "OnKeyPress", New KeyPressEventArgs(ChrW(key)))
     End Sub
 End Module

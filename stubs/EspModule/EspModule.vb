@@ -3,7 +3,8 @@
 ''' Usage: EspModule.exe PORT FLASHFILE. It unframes requests (C0 ends a frame; DB DC and DB DD
 ''' stand for C0 and DB), checks and answers them as the loader does: 1, command, length, a 4-byte
 ''' value, status and error bytes (0 0 for success), framed and escaped. Flash writes land in
-''' FLASHFILE. Bytes outside frames are text lines ending in CR: each is logged and echoed back.
+''' FLASHFILE. Bytes outside frames are text lines ending in CR: each is logged and its bytes echoed
+''' back with CR LF.
 ''' One line is printed for each request handled.
 ''' </summary>
 Module EspModule
@@ -30,10 +31,10 @@ Module EspModule
                     If b = &HC0 Then
                         inFrame = True : frame.Clear() : line.Clear()
                     ElseIf b = 13 Then
-                        Dim lineText As String = Text.Encoding.ASCII.GetString(line.ToArray())
+                        Console.WriteLine("text line: " & Text.Encoding.ASCII.GetString(line.ToArray()))
+                        line.AddRange({13, 10})
+                        Port.Write(line.ToArray(), 0, line.Count)
                         line.Clear()
-                        Console.WriteLine("text line: " & lineText)
-                        Port.Write(lineText & vbCrLf)
                     ElseIf b <> 10 Then
                         line.Add(b)
                     End If
