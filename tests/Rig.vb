@@ -163,6 +163,8 @@ Module Rig
     ''' <summary>Stops (STOP) or resumes (CONT) the stand-in: a module that no longer answers.</summary>
     Sub Standin(ByVal signal As String)
         Process.Start("pkill", "-" & signal & " -f EspModule.exe").WaitForExit()
+        ' What it kept while stopped is answered now, before the next test reads the log.
+        If signal = "CONT" Then Thread.Sleep(200)
     End Sub
 
     ''' <summary>Raises an event on a control as Windows Forms does, through its On... method.</summary>
