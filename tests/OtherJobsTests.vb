@@ -74,10 +74,7 @@ Public Class OtherJobsTests
                  Dim log() As String = Logged(mark)
                  Assert.Equal(Enumerable.Repeat("SYNC: ok", 8), log.Take(8))
                  Assert.Equal(Enumerable.Range(0, 12).Select(Function(i) "READ_REG " & Hex(&H3FF00050 + 4 * i)), log.Skip(8).Take(12).Select(Function(l) l.Substring(0, 17)))
-                 Assert.Equal({"MEM_BEGIN size 32, 2 blocks of 16 at 40100000: ok", "MEM_DATA block 0, 16 bytes: ok",
-                               "MEM_DATA block 1, 16 bytes: ok", "MEM_BEGIN size 16, 1 blocks of 16 at 3FFE8000: ok",
-                               "MEM_DATA block 0, 16 bytes: ok", "MEM_END flag 0, entry 40100000: ok",
-                               "CHANGE_BAUDRATE to 3000000 from 115200: ok", "SYNC: ok"}, log.Skip(20))
+                 Assert.Equal(RamLoad.Concat({"SYNC: ok"}), log.Skip(20))
                  d.Button3.PerformClick()
                  Assert.Contains("123456 - prs", Boxes.Last())
                  ' With the port closed a Position button adds a line and sends nothing; Init says why.

@@ -16,6 +16,10 @@ Module Rig
     Friend Dialogs As New Queue(Of Action(Of Form))
     ''' <summary>The tests' files. It holds no pictures: Mono's file dialog can deadlock making thumbnails.</summary>
     Friend ReadOnly Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "espprog-tests")).FullName
+    ''' <summary>The stand-in's log of StrDSS1 to StrDSS7: the RAM program's load and the rate change.</summary>
+    Friend ReadOnly RamLoad As String() = {"MEM_BEGIN size 32, 2 blocks of 16 at 40100000: ok", "MEM_DATA block 0, 16 bytes: ok",
+        "MEM_DATA block 1, 16 bytes: ok", "MEM_BEGIN size 16, 1 blocks of 16 at 3FFE8000: ok", "MEM_DATA block 0, 16 bytes: ok",
+        "MEM_END flag 0, entry 40100000: ok", "CHANGE_BAUDRATE to 3000000 from 115200: ok"}
     Private Work As New BlockingCollection(Of Action)
     Private Answerer As Windows.Forms.Timer
 
