@@ -530,7 +530,13 @@ Module M1
                         MsgBox("Programing as failed. Number block: " & ESPd.BlockNumber, MsgBoxStyle.Critical, "Warning!")
                     End If
                 End If
-            Case 15 'Complete programing
+            Case 15 'Block not acknowledged
+                ' Case 16 timed out without giving up: the same block is sent again and 16 waits
+                ' for it. Errors is kept, so ESPSetErrors still ends a write that gets no answer.
+                T1Tick = 0
+                ESPd.CodeReturn = 0
+                ESPd.DataBoolEnd = ESPGetFlash()
+                T1Mode = 16
             Case 16 'End JOB
                 If ESPd.CodeReturn = &H3 Then
                     ESPd.Errors = 0
