@@ -970,9 +970,9 @@ Module M2
 
         Dim Checksum As Integer
 
-        ' Replies shorter than 8 bytes, or ones whose first byte is not 1, are ignored. The status
-        ' checks below read b(8) and b(9), so a handled reply needs at least 10 bytes.
-        If b.Length < 8 Then Exit Sub
+        ' Replies shorter than 10 bytes, or ones whose first byte is not 1, are ignored: the status
+        ' checks below read b(8) and b(9).
+        If b.Length < 10 Then Exit Sub
         If b(0) = 1 Then
             ComandResponse = b(1)
             ' Example: b(2) = 0x02, b(3) = 0x00 gives DataSize 2.
