@@ -354,13 +354,16 @@ Module M5
                                     aa = aa & vbCrLf & "Friend StrDSS" & StrN & " As Byte() = { "
                                 Else
                                     StrN += 1
-                                    aa = aa & " } " & vbCrLf & "Friend StrDSS" & StrN & " As Byte() = { "
+                                    ' The array ends at its last item: the comma and " _" after it go.
+                                    aa = aa.TrimEnd((" _" & vbCrLf).ToCharArray()).TrimEnd(","c) & " } " & vbCrLf & "Friend StrDSS" & StrN & " As Byte() = { "
                                 End If
                             End If
 
                         End If
 
                     Next
+                    ' The last array is closed the same way.
+                    If aa <> "" Then aa = aa.TrimEnd((" _" & vbCrLf).ToCharArray()).TrimEnd(","c) & " }" & vbCrLf
                     If .SFD.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         IO.File.WriteAllText(.SFD.FileName, aa)
 
@@ -415,7 +418,8 @@ Module M5
                         End If
 
                     Next
-                    aa = aa & vbCrLf & "}"
+                    ' The last row gets its 0 item and brace, then the outer brace closes.
+                    aa = aa & " 0 } _" & vbCrLf & "}"
                     F1.Tx1.Text = aa
                     If .SFD.ShowDialog = Windows.Forms.DialogResult.OK Then
                         ' The chosen file name gets ".txt" appended.

@@ -102,12 +102,13 @@ Public Class OtherJobsTests
                  IO.File.Delete(table & ".txt")
                  Files.Enqueue(dump) : Files.Enqueue(arrays)
                  f.Button8.PerformClick()
-                 Assert.Equal(vbCrLf & "Friend StrDSS1 As Byte() = {  &HC0, &H00, &H08, &H24, _" & vbCrLf & " &H00, &H00, _" & vbCrLf &
-                              " } " & vbCrLf & "Friend StrDSS2 As Byte() = {  &HDB, &H55, _" & vbCrLf, IO.File.ReadAllText(arrays))
+                 ' Each array ends at its last item and is closed, the last one too.
+                 Assert.Equal(vbCrLf & "Friend StrDSS1 As Byte() = {  &HC0, &H00, &H08, &H24, _" & vbCrLf & " &H00, &H00 } " & vbCrLf &
+                              "Friend StrDSS2 As Byte() = {  &HDB, &H55 }" & vbCrLf, IO.File.ReadAllText(arrays))
                  Files.Enqueue(dump) : Files.Enqueue(table)
                  f.Button9.PerformClick()
                  Dim expected As String = "Friend MessESP as Byte(,) = { _" & vbCrLf & "{ &HC0, &H00, &H08, &H24, _" & vbCrLf &
-                     " &H00, &H00, _" & vbCrLf & " 0 }, _ " & vbCrLf & "{ &HDB, &H55, _" & vbCrLf & vbCrLf & "}"
+                     " &H00, &H00, _" & vbCrLf & " 0 }, _ " & vbCrLf & "{ &HDB, &H55, _" & vbCrLf & " 0 } _" & vbCrLf & "}"
                  Assert.Equal(expected, IO.File.ReadAllText(table & ".txt"))
                  Assert.Equal(expected, f.Tx1.Text)
                  Assert.Empty(Boxes)
