@@ -33,8 +33,8 @@ Module M3
         Dim bytes As Byte() = encoding.GetBytes(input)
         Using outputStream As IO.Stream = New IO.MemoryStream()
 
-            ' The output is raw Deflate data, with no GZip header or trailer.
-            Using compressionStream = New IO.Compression.DeflateStream( _
+            ' The output is a whole GZip stream, header and trailer included, as DecompressGZip reads.
+            Using compressionStream = New IO.Compression.GZipStream( _
                   outputStream, _
                   System.IO.Compression.CompressionMode.Compress)
                 compressionStream.Write(bytes, 0, bytes.Length)

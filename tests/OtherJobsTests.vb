@@ -114,4 +114,9 @@ Public Class OtherJobsTests
                  Assert.Empty(Boxes)
              End Sub)
     End Sub
+
+    <Fact>
+    Sub CompressGZip_gives_what_DecompressGZip_reads()
+        Assert.Equal("ESP Prog", Text.Encoding.Unicode.GetString(DecompressGZip(CompressGZip("ESP Prog"))))
+    End Sub
 End Class
