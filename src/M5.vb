@@ -4,21 +4,28 @@ Imports System.Threading
 Module M5
     Friend ThreadStatus As Boolean
     ''' <summary>
-    ''' The thread object is created once, and a Thread can be started only once, so a second
-    ''' StartThreadData call throws.
+    ''' A Thread can be started only once, so StartThreadData makes a new one for each write.
     ''' </summary>
-    Private gData As Thread = New Thread(AddressOf GetThreadData)
+    Private gData As Thread
+    ''' <summary>
+    ''' The F1 of the thread that called StartThreadData. Default form instances belong to the
+    ''' thread that uses them, so the worker runs each step on this form's thread.
+    ''' </summary>
+    Private gForm As F1
     Private Delegate Sub d_getText(ByVal t As String)
     Sub StartThreadData()
         Dim MaxSinchro As Integer = 500
 
+        gForm = F1
+        gData = New Thread(AddressOf GetThreadData)
         ' As a background thread it does not keep the process alive after the forms close.
         gData.IsBackground = True
         M5.ThreadStatus = True
         gData.Start()
     End Sub
     ''' <summary>
-    ''' State machine for the write. It runs until ThreadStatus is set False, calls
+    ''' State machine for the write. It runs until ThreadStatus is set False, each step on F1's own
+    ''' thread (the forms, the port and the message boxes are that thread's), calls
     ''' Application.DoEvents on every pass, and always returns Nothing.
     ''' </summary>
     Function GetThreadData()
@@ -29,15 +36,16 @@ Module M5
         M5.ThreadStatus = True
 
         Do While M5.ThreadStatus = True
+            gForm.Invoke(Sub()
             Select Case themodeThread
                 Case 0
 
                     ESPd.DataSize = ESPd.Data.Length
                     F1.Status.Text = "Status: Writing FLASH"
                     ESPd.Data1Block = 1024
-                    ' BlockSize counts 1024-byte blocks plus one for a partial tail: 2148 bytes
-                    ' gives Round(2.10) = 2, remainder 100, so 3 blocks.
-                    ESPd.BlockSize = Math.Round(ESPd.DataSize / ESPd.Data1Block)
+                    ' BlockSize counts whole 1024-byte blocks plus one for a partial tail: 2148
+                    ' bytes gives 2148 \ 1024 = 2, remainder 100, so 3 blocks.
+                    ESPd.BlockSize = ESPd.DataSize \ ESPd.Data1Block
                     Data1BlocktmP = ESPd.DataSize Mod ESPd.Data1Block
                     If Data1BlocktmP > 0 Then
                         ESPd.BlockSize = ESPd.BlockSize + 1
@@ -191,6 +199,7 @@ Module M5
 
 
             End Select
+                         End Sub)
             Application.DoEvents()
         Loop
         ThrStatus = Nothing
