@@ -44,9 +44,11 @@ Module M4
                             Case "COMPort"
                                 ' The port name is not changed while the port is open.
                                 If F1.SP1.IsOpen = False Then
-                                    ' Indices are stored as text; a non-numeric or out-of-range
-                                    ' value throws and ends loading.
-                                    F1.ComPort.SelectedIndex = S1(1)
+                                    ' Indices are stored as text; a non-numeric value throws and
+                                    ' ends loading. An index that names no port in the list, -1
+                                    ' (none chosen) or one past it (a port that is gone), keeps the
+                                    ' current choice.
+                                    If CInt(S1(1)) >= 0 And CInt(S1(1)) < F1.ComPort.Items.Count Then F1.ComPort.SelectedIndex = S1(1)
                                     F1.SP1.PortName = F1.ComPort.SelectedItem.ToString
                                 End If
                             Case "RememberFile"

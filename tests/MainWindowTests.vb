@@ -52,15 +52,18 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Sub LoadConfFile_skips_comments_and_lines_without_the_closing_marks()
+    Sub LoadConfFile_skips_comments_lines_without_the_closing_marks_and_ports_not_in_the_list()
         OnUi(Sub()
                  Dim f As F1 = Program(fresh:=True)
+                 Dim port As String = f.SP1.PortName
+                 ' No port chosen (-1) and a port that is gone (99) leave the port name, and loading goes on.
                  IO.File.WriteAllLines(Application.StartupPath & "/conf.dd",
-                                       {"//BAUD===0===", "BAUD===1", "FlashSpeed===2===", "Single===1===trailing"})
+                                       {"//BAUD===0===", "BAUD===1", "COMPort===-1===", "FlashSpeed===2===", "COMPort===99===", "Single===1===trailing"})
                  M4.LoadConfFile()
                  Assert.Equal("115200", f.ComBAUD.Text)
                  Assert.Equal("20MHz", f.ComboFlashSpeed.Text)
                  Assert.True(f.ChSingle.Checked)
+                 Assert.Equal(port, f.SP1.PortName)
              End Sub)
     End Sub
 
