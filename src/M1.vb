@@ -19,7 +19,7 @@ Module M1
     Public Sub MonitorON()
         Dim r As Boolean
         MsgBox(r)
-        Dim result As IntPtr = SendMessage(F1.Handle, WM_SYSCOMMAND, SC_MONITORPOWER, 0L)
+        Dim result As IntPtr = SendMessage(F1.Handle, WM_SYSCOMMAND, SC_MONITORPOWER, MONITOR_ON)
     End Sub
     Private CommESP()() As Byte
     Friend DataTypeUART As Integer = 0
