@@ -199,7 +199,7 @@ Module M5
 
 
             End Select
-                         End Sub)
+            End Sub)
             Application.DoEvents()
         Loop
         ThrStatus = Nothing
