@@ -461,16 +461,16 @@ Module M1
                 If Not BAUD3000 Then ESPd.Data1Block = 1024 Else ESPd.Data1Block = 16 * 1024
                 ' Ceiling division. 300000 bytes at 1024 gives 292 full blocks plus 992 left over,
                 ' so 293 blocks. At 16384 it gives 18 full blocks plus 5088, so 19 blocks.
-                ESPd.BlockSize = ESPd.DataSize \ ESPd.Data1Block
+                ESPd.BlockCount = ESPd.DataSize \ ESPd.Data1Block
                 ' e is a UInt16. The remainder is always below Data1Block, at most 16383, so it
                 ' fits.
                 e = ESPd.DataSize Mod ESPd.Data1Block
-                If e > 0 Then ESPd.BlockSize += 1
+                If e > 0 Then ESPd.BlockCount += 1
                 T1Mode = 13
                 ESPd.Errors = 0
                 ' PB.Maximum equals the block count, so the bar is full when the last block is
                 ' acknowledged.
-                F1.PB.Maximum = CInt(ESPd.BlockSize)
+                F1.PB.Maximum = CInt(ESPd.BlockCount)
                 F1.PB.Minimum = 0
                 F1.PB.Value = 0
                 ESPd.DataOffset = 0
@@ -496,10 +496,10 @@ Module M1
                 bp(10) = CByte((ESPd.DataSize And &HFF00) >> &H8)
                 bp(11) = CByte((ESPd.DataSize And &HFF0000) >> &H10)
                 bp(12) = CByte((ESPd.DataSize And &HFF000000) >> &H18)
-                bp(13) = CByte((ESPd.BlockSize And &HFF) >> &H0)
-                bp(14) = CByte((ESPd.BlockSize And &HFF00) >> &H8)
-                bp(15) = CByte((ESPd.BlockSize And &HFF0000) >> &H10)
-                bp(16) = CByte((ESPd.BlockSize And &HFF000000) >> &H18)
+                bp(13) = CByte((ESPd.BlockCount And &HFF) >> &H0)
+                bp(14) = CByte((ESPd.BlockCount And &HFF00) >> &H8)
+                bp(15) = CByte((ESPd.BlockCount And &HFF0000) >> &H10)
+                bp(16) = CByte((ESPd.BlockCount And &HFF000000) >> &H18)
                 bp(17) = CByte((ESPd.Data1Block And &HFF) >> &H0)
                 bp(18) = CByte((ESPd.Data1Block And &HFF00) >> &H8)
                 bp(19) = CByte((ESPd.Data1Block And &HFF0000) >> &H10)
@@ -555,9 +555,9 @@ Module M1
                     ' the size request from case 13.
                     ESPd.CodeReturn = 2
                     ESPd.BlockNumber += 1
-                    ' BlockNumber counts acknowledged blocks. Reaching BlockSize, the count sent
+                    ' BlockNumber counts acknowledged blocks. Reaching BlockCount, the count sent
                     ' in case 13, ends the upload.
-                    If ESPd.BlockNumber = ESPd.BlockSize Then
+                    If ESPd.BlockNumber = ESPd.BlockCount Then
                         T1Mode = 17
                     Else
 

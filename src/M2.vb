@@ -28,7 +28,7 @@ Module M2
         Public DataBoolEnd As Boolean   '<- Data end transmited
         Public DataSize As UInt32       '<- files size
         Public DataOffset As UInt32     '<- Data ofset
-        Public BlockSize As UInt32      '<- Data block size to send
+        Public BlockCount As UInt32     '<- number of blocks to send
         Public BlockNumber As UInt32    '<- Data package 
         Public Data1Block As UInt32     '<- byte count in one package
         Public StepAdress As UInt32     '<- address step

@@ -43,16 +43,16 @@ Module M5
                     ESPd.DataSize = ESPd.Data.Length
                     F1.Status.Text = "Status: Writing FLASH"
                     ESPd.Data1Block = 1024
-                    ' BlockSize counts whole 1024-byte blocks plus one for a partial tail: 2148
+                    ' BlockCount counts whole 1024-byte blocks plus one for a partial tail: 2148
                     ' bytes gives 2148 \ 1024 = 2, remainder 100, so 3 blocks.
-                    ESPd.BlockSize = ESPd.DataSize \ ESPd.Data1Block
+                    ESPd.BlockCount = ESPd.DataSize \ ESPd.Data1Block
                     Data1BlocktmP = ESPd.DataSize Mod ESPd.Data1Block
                     If Data1BlocktmP > 0 Then
-                        ESPd.BlockSize = ESPd.BlockSize + 1
+                        ESPd.BlockCount = ESPd.BlockCount + 1
                     End If
                     themodeThread = 1
                     ESPd.Errors = 0
-                    F1.PB.Maximum = ESPd.BlockSize
+                    F1.PB.Maximum = ESPd.BlockCount
                     F1.PB.Minimum = 0
                     F1.PB.Value = 0
 
@@ -69,16 +69,16 @@ Module M5
                     aa(6) = 1
                     aa(7) = 58
                     aa(8) = 0
-                    ' Bytes 9 to 20 carry DataSize, BlockSize and Data1Block as 32-bit
+                    ' Bytes 9 to 20 carry DataSize, BlockCount and Data1Block as 32-bit
                     ' little-endian values; a DataSize of 2148 gives 100, 8, 0, 0.
                     aa(9) = ESPd.DataSize >> 0 And 255
                     aa(10) = ESPd.DataSize >> 8 And 255
                     aa(11) = ESPd.DataSize >> 16 And 255
                     aa(12) = ESPd.DataSize >> 24 And 255
-                    aa(13) = ESPd.BlockSize >> 0 And 255
-                    aa(14) = ESPd.BlockSize >> 8 And 255
-                    aa(15) = ESPd.BlockSize >> 16 And 255
-                    aa(16) = ESPd.BlockSize >> 24 And 255
+                    aa(13) = ESPd.BlockCount >> 0 And 255
+                    aa(14) = ESPd.BlockCount >> 8 And 255
+                    aa(15) = ESPd.BlockCount >> 16 And 255
+                    aa(16) = ESPd.BlockCount >> 24 And 255
                     aa(17) = ESPd.Data1Block >> 0 And 255
                     aa(18) = ESPd.Data1Block >> 8 And 255
                     aa(19) = ESPd.Data1Block >> 16 And 255
@@ -134,8 +134,8 @@ Module M5
                         End If
                         themodeThread = 3
                         ESPd.BlockNumber += 1
-                        ' The write is finished once BlockNumber reaches BlockSize.
-                        If ESPd.BlockNumber = ESPd.BlockSize Then
+                        ' The write is finished once BlockNumber reaches BlockCount.
+                        If ESPd.BlockNumber = ESPd.BlockCount Then
                             themodeThread = 5
                         End If
                         F1.PB.Value = ESPd.BlockNumber
