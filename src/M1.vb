@@ -38,7 +38,7 @@ Module M1
     ''' <summary>
     ''' Retry counter, used by the sync loop in case 11.
     ''' </summary>
-    Friend T1TmpCnt As UInt16
+    Friend T1Retries As UInt16
 
     ''' <summary>
     ''' Set while the port is open in frame mode, so a lost port is reported only once.
@@ -222,7 +222,7 @@ Module M1
                         ' state before the single warning.
                         T1Mode = 0
                         T1Tick = 0
-                        T1TmpCnt = 0
+                        T1Retries = 0
                         ESPd.Init = False
                         ESPd.CountInit = 0
                         BlockPortOpenMSG = False
@@ -265,7 +265,7 @@ Module M1
                     .PB.Value = 0
                     .Status.Text = "Status: Ready"
                     T1Tick = 0
-                    T1TmpCnt = 0
+                    T1Retries = 0
                     If F21.Visible Then
                         ' While F21 is visible, the port is put back to 115200 baud and read line
                         ' by line instead of as frames.
@@ -279,7 +279,7 @@ Module M1
                 T1Mode = 2
                 T1Tick = 0
                 F1.Status.Text = "Status: Initialization"
-                T1TmpCnt = 0
+                T1Retries = 0
                 ESPd.Init = False
                 ESPd.CountInit = 0
                 ' Replies must be decoded as frames during the run, so terminal line mode is
@@ -387,7 +387,7 @@ Module M1
                 T1Mode = 3
                 F1.Button7.Text = "Stop"
                 ESPd.DataOffset = 0
-                T1TmpCnt = 0
+                T1Retries = 0
                 ' With ChProgSet cleared, the pulses in 3–5 are skipped and sync starts at once.
                 If F1.ChProgSet.Checked = False Then T1Mode = 10
 
@@ -432,7 +432,7 @@ Module M1
                     ' another sync frame is sent.
                     If ESPd.CountInit > 15 Then
                         T1Mode = 20
-                        T1TmpCnt = 0
+                        T1Retries = 0
                         ' Rate indexes 6 and up skip the requests in 20–27 and run 150–170, which
                         ' raises the port rate before flashing.
                         If BAUD3000 Then
@@ -446,11 +446,11 @@ Module M1
                 Else
                     If T1Tick > 10 Then
                         T1Mode = 10
-                        T1TmpCnt += 1
+                        T1Retries += 1
                         ' The sync is resent after each 10-tick silence. On the fourth timeout
-                        ' (T1TmpCnt = 4) the run goes back to mode 2, which resets the lines and
+                        ' (T1Retries = 4) the run goes back to mode 2, which resets the lines and
                         ' the counter.
-                        If T1TmpCnt > 3 Then T1Mode = 2
+                        If T1Retries > 3 Then T1Mode = 2
                     End If
                 End If
             Case 12
@@ -616,7 +616,7 @@ Module M1
                     ' again from mode 1.
                     If ESPd.CountInit > 3 Then
                         T1Mode = 42
-                        T1TmpCnt = 0
+                        T1Retries = 0
                         T1Tick = 0
                     Else
                         T1Mode = 1

@@ -180,7 +180,7 @@ Module M5
                     If ESPd.Init = True Then
                         If ESPd.CountInit > 3 Then
                             themodeThread = 12
-                            T1TmpCnt = 0
+                            T1Retries = 0
                             T1Tick = 0
 
                         Else
@@ -214,12 +214,12 @@ Module M5
         F1.PB.Value = 0
         F1.Status.Text = "Status: Ready"
         T1Tick = 0
-        T1TmpCnt = 0
+        T1Retries = 0
         T1Mode = 2
 
         T1Tick = 0
         F1.Status.Text = "Status: Initialization"
-        T1TmpCnt = 0
+        T1Retries = 0
         ESPd.Init = False
         ESPd.CountInit = 0
         If F1.SP1.IsOpen = False Then
@@ -299,7 +299,7 @@ Module M5
         F1.Button7.Text = "Stop"
 
         ESPd.DataOffset = 0
-        T1TmpCnt = 0
+        T1Retries = 0
         Thread.Sleep(50)
         F1.SP1.DtrEnable = False
         F1.SP1.RtsEnable = True
