@@ -257,7 +257,7 @@ Module M1
         ' Runs before the state checks, so frames received since the last tick are decoded first.
         COMPortParse()
         Dim b() As Byte
-        Dim e As UInt16
+        Dim Remainder As UInt16
         Dim DataOff As UInt32
         Select Case T1Mode
             Case 0 'Mode wite rx port
@@ -462,10 +462,10 @@ Module M1
                 ' Ceiling division. 300000 bytes at 1024 gives 292 full blocks plus 992 left over,
                 ' so 293 blocks. At 16384 it gives 18 full blocks plus 5088, so 19 blocks.
                 ESPd.BlockCount = ESPd.DataSize \ ESPd.Data1Block
-                ' e is a UInt16. The remainder is always below Data1Block, at most 16383, so it
+                ' Remainder is a UInt16. It is always below Data1Block, at most 16383, so it
                 ' fits.
-                e = ESPd.DataSize Mod ESPd.Data1Block
-                If e > 0 Then ESPd.BlockCount += 1
+                Remainder = ESPd.DataSize Mod ESPd.Data1Block
+                If Remainder > 0 Then ESPd.BlockCount += 1
                 T1Mode = 13
                 ESPd.Errors = 0
                 ' PB.Maximum equals the block count, so the bar is full when the last block is

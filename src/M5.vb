@@ -32,7 +32,7 @@ Module M5
         Dim ThrStatus As Object = 0
         Dim themodeThread As Integer = 0
 
-        Dim Data1BlocktmP As UInt16
+        Dim Remainder As UInt16
         M5.ThreadStatus = True
 
         Do While M5.ThreadStatus = True
@@ -46,8 +46,8 @@ Module M5
                     ' BlockCount counts whole 1024-byte blocks plus one for a partial tail: 2148
                     ' bytes gives 2148 \ 1024 = 2, remainder 100, so 3 blocks.
                     ESPd.BlockCount = ESPd.DataSize \ ESPd.Data1Block
-                    Data1BlocktmP = ESPd.DataSize Mod ESPd.Data1Block
-                    If Data1BlocktmP > 0 Then
+                    Remainder = ESPd.DataSize Mod ESPd.Data1Block
+                    If Remainder > 0 Then
                         ESPd.BlockCount = ESPd.BlockCount + 1
                     End If
                     themodeThread = 1
