@@ -18,7 +18,7 @@ Public Class F21
 
             ' Carriage return (13) ends each command; a closed port or write failure lands in the
             ' message box below.
-            F1.SP1.Write(Me.CBox1.Text + Chr(13))
+            F1.SP1.Write(Me.CBox1.Text + vbCr)
 
         Catch ex As Exception
             MsgBox("Error:" & vbNewLine & ex.Message, MsgBoxStyle.Critical, "Error!")

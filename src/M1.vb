@@ -458,7 +458,7 @@ Module M1
                 F1.Status.Text = "Status: Writing FLASH"
                 ' Blocks are 1024 bytes at the selected rate, and 16 KiB after the switch to
                 ' 3,000,000 baud.
-                If Not BAUD3000 Then ESPd.Data1Block = 1024 Else ESPd.Data1Block = 16 * 1024
+                If Not BAUD3000 Then ESPd.Data1Block = BLOCKSIZE_FLASH Else ESPd.Data1Block = 16 * 1024
                 ' Ceiling division. 300000 bytes at 1024 gives 292 full blocks plus 992 left over,
                 ' so 293 blocks. At 16384 it gives 18 full blocks plus 5088, so 19 blocks.
                 ESPd.BlockCount = ESPd.DataSize \ ESPd.Data1Block

@@ -40,7 +40,7 @@ Module M2
         Public TransData() As Byte      '<- Transmit Data to UART
     End Structure
 
-    Private Const BLOCKSIZE_FLASH = 1024
+    Friend Const BLOCKSIZE_FLASH = 1024
 
     Private _eSPGetData As Integer
 

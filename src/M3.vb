@@ -15,7 +15,7 @@ Module M3
                 ' Read returns 0 only at the end of the stream. A short read is not treated as the
                 ' end.
                 Do
-                    bytesRead = inputStream.Read(byteBuffer, 0, 4096)
+                    bytesRead = inputStream.Read(byteBuffer, 0, byteBuffer.Length)
 
                     If bytesRead > 0 Then
                         outputStream.Write(byteBuffer, 0, bytesRead)

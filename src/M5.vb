@@ -42,7 +42,7 @@ Module M5
 
                     ESPd.DataSize = ESPd.Data.Length
                     F1.Status.Text = "Status: Writing FLASH"
-                    ESPd.Data1Block = 1024
+                    ESPd.Data1Block = BLOCKSIZE_FLASH
                     ' BlockCount counts whole 1024-byte blocks plus one for a partial tail: 2148
                     ' bytes gives 2148 \ 1024 = 2, remainder 100, so 3 blocks.
                     ESPd.BlockCount = ESPd.DataSize \ ESPd.Data1Block
