@@ -58,77 +58,77 @@ Public Class F41
     Private Sub Button6_Click(sender As System.Object, e As System.EventArgs) Handles Button6.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0201, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0201, 0, MessESP0201.Length)
 
     End Sub
 
     Private Sub Button7_Click(sender As System.Object, e As System.EventArgs) Handles Button7.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0202, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0202, 0, MessESP0202.Length)
 
     End Sub
 
     Private Sub Button8_Click(sender As System.Object, e As System.EventArgs) Handles Button8.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0203, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0203, 0, MessESP0203.Length)
 
     End Sub
 
     Private Sub Button9_Click(sender As System.Object, e As System.EventArgs) Handles Button9.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0204, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0204, 0, MessESP0204.Length)
 
     End Sub
 
     Private Sub Button10_Click(sender As System.Object, e As System.EventArgs) Handles Button10.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0205, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0205, 0, MessESP0205.Length)
 
     End Sub
 
     Private Sub Button11_Click(sender As System.Object, e As System.EventArgs) Handles Button11.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0206, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0206, 0, MessESP0206.Length)
 
     End Sub
 
     Private Sub Button12_Click(sender As System.Object, e As System.EventArgs) Handles Button12.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0207, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0207, 0, MessESP0207.Length)
 
     End Sub
 
     Private Sub Button13_Click(sender As System.Object, e As System.EventArgs) Handles Button13.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0208, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0208, 0, MessESP0208.Length)
 
     End Sub
 
     Private Sub Button14_Click(sender As System.Object, e As System.EventArgs) Handles Button14.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0209, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0209, 0, MessESP0209.Length)
 
     End Sub
 
     Private Sub Button15_Click(sender As System.Object, e As System.EventArgs) Handles Button15.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0210, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0210, 0, MessESP0210.Length)
 
     End Sub
 
     Private Sub Button16_Click(sender As System.Object, e As System.EventArgs) Handles Button16.Click
         On Error Resume Next
         Tx1.Text = Tx1.Text & vbCrLf
-        F1.SP1.Write(MessESP0211, 0, MessESP0200.Length)
+        F1.SP1.Write(MessESP0211, 0, MessESP0211.Length)
 
     End Sub
 
