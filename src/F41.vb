@@ -36,12 +36,9 @@ Public Class F41
 
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
 
-        Dim byte1 As Integer = &HC
-        Dim Byte2 As Int32 = &HD
         Dim ch As String = "prs"
-        Dim sr As String = New String(ch.ToCharArray())
 
-        MsgBox(prs + " - " + sr)
+        MsgBox(prs + " - " + ch)
     End Sub
 
     Private Sub Button5_Click(sender As System.Object, e As System.EventArgs) Handles Button5.Click

@@ -19,7 +19,7 @@ Module M1
     Public Sub MonitorON()
         Dim r As Boolean
         MsgBox(r)
-        Dim result As IntPtr = SendMessage(F1.Handle, WM_SYSCOMMAND, SC_MONITORPOWER, MONITOR_ON)
+        SendMessage(F1.Handle, WM_SYSCOMMAND, SC_MONITORPOWER, MONITOR_ON)
     End Sub
     Private CommESP()() As Byte
     Friend DataTypeUART As Integer = 0
@@ -87,12 +87,10 @@ Module M1
     ''' Two hex digits and a trailing space for 0–255: 10 gives "0A " and 200 gives "C8 ".
     ''' </summary>
     Public Function HexString(ByVal i As Integer) As String
-        Dim res As String = ""
         Dim hx As String = Hex$(i)
         If i < 16 Then hx = "0" & hx
         hx = hx + " "
-        res = hx
-        Return res
+        Return hx
     End Function
 
     ''' <summary>
@@ -102,9 +100,7 @@ Module M1
         Dim res As String = ""
         Dim i As Integer
         For i = 1 To Len(s)
-            Dim l1 As String
-            l1 = HexString(Asc(Mid(s, i, 1)))
-            res = res + l1
+            res = res + HexString(Asc(Mid(s, i, 1)))
         Next
 
         Return res

@@ -951,7 +951,6 @@ Module M2
         End If
 
         ' ESPd.TransData keeps the last frame built here.
-        Array.Resize(ESPd.TransData, ESPFlash.Length)
         ESPd.TransData = ESPFlash
         F1.SP1.Write(ESPFlash, 0, ESPFlash.Length)
 
@@ -959,29 +958,18 @@ Module M2
     End Function
     ''' <summary>
     ''' Decodes one reply that has already been unescaped. A reply starts with 1, then the command
-    ''' it answers, then the length low byte first. Bytes 8 and 9 carry the status, and CodeReturn
-    ''' is set only when both are zero. On a nonzero status CodeReturn keeps its old value.
+    ''' it answers, then the length low byte first and a 4-byte value. Bytes 8 and 9 carry the
+    ''' status, and CodeReturn is set only when both are zero. On a nonzero status CodeReturn keeps
+    ''' its old value.
     ''' </summary>
     Public Sub ESPDataDecode(ByVal b() As Byte)
         Dim ComandResponse As Byte
-        Dim DataSize As Integer
-        Dim DataDigest As Integer
-        Dim DataValue() As Byte
-
-        Dim Checksum As Integer
 
         ' Replies shorter than 10 bytes, or ones whose first byte is not 1, are ignored: the status
         ' checks below read b(8) and b(9).
         If b.Length < 10 Then Exit Sub
         If b(0) = 1 Then
             ComandResponse = b(1)
-            ' Example: b(2) = 0x02, b(3) = 0x00 gives DataSize 2.
-            DataSize = b(3) * 256 + b(2)
-            DataDigest = b(4) * 4096 + b(5) * 256 + b(6) * &H10 + b(7)
-
-            DataValue = {b(4), b(5), b(6), b(7)}
-
-            Checksum = ESPXorGet(b)
 
             Select Case ComandResponse
                 Case 8

@@ -31,7 +31,7 @@ Module M3
         ' Defaults to UTF-16 little-endian, two bytes per character for most text.
         encoding = If(encoding, System.Text.Encoding.Unicode)
         Dim bytes As Byte() = encoding.GetBytes(input)
-        Using outputStream As IO.Stream = New IO.MemoryStream()
+        Using outputStream As New IO.MemoryStream()
 
             ' The output is a whole GZip stream, header and trailer included, as DecompressGZip reads.
             Using compressionStream = New IO.Compression.GZipStream( _
@@ -41,7 +41,7 @@ Module M3
                 ' Closing flushes the final compressed block. ToArray still works on the closed
                 ' MemoryStream.
                 compressionStream.Close()
-                Return CType(outputStream, IO.MemoryStream).ToArray()
+                Return outputStream.ToArray()
             End Using
         End Using
     End Function

@@ -71,8 +71,6 @@ Module M4
                                 F1.ComboFlashSpeed.SelectedIndex = S1(1)
                             Case "TerminalList"
                                 F21.CBox1.SelectedIndex = S1(1)
-                                Dim tst As Integer = F21.CBox1.SelectedIndex
-                                tst = 0
                             Case "TerminalString"
                                 F21.CBox1.Text = S1(1)
                             Case "AutoProgSet"
@@ -90,8 +88,7 @@ Module M4
 
             Next
         Catch ex As Exception
-            Dim ErrorSTR As String = ex.Message
-            ErrorSTR = ""
+
         End Try
     End Sub
     Sub SaveConfFile()

@@ -14,8 +14,6 @@ Module M5
     Private gForm As F1
     Private Delegate Sub d_getText(ByVal t As String)
     Sub StartThreadData()
-        Dim MaxSinchro As Integer = 500
-
         gForm = F1
         gData = New Thread(AddressOf GetThreadData)
         ' As a background thread it does not keep the process alive after the forms close.
@@ -29,7 +27,6 @@ Module M5
     ''' Application.DoEvents on every pass, and always returns Nothing.
     ''' </summary>
     Function GetThreadData()
-        Dim ThrStatus As Object = 0
         Dim themodeThread As Integer = 0
 
         Dim Remainder As UInt16
@@ -202,8 +199,7 @@ Module M5
             End Sub)
             Application.DoEvents()
         Loop
-        ThrStatus = Nothing
-        Return ThrStatus
+        Return Nothing
     End Function
 
     ''' <summary>
