@@ -42,17 +42,6 @@ Module M2
 
     Friend Const BLOCKSIZE_FLASH = 1024
 
-    Private _eSPGetData As Integer
-
-    Private Property ESPGetData0(p1 As Integer) As Integer
-        Get
-            Return _eSPGetData
-        End Get
-        Set(value As Integer)
-            _eSPGetData = value
-        End Set
-    End Property
-
     ''' <summary>
     ''' Builds sync frames in the same layout that ESPGetData produces, but with the bytes written
     ''' out in full. Only ESP_Sinchro_1 is returned: eight 46-byte frames back to back, 8 x 46 = 368
@@ -811,8 +800,8 @@ Module M2
 
         Dim i, j, k As UInt32
 
-        ESPData(0) = &HC0
-        ESPData(1) = &H0 'first byte transmitted returns zero...
+        ESPdata(0) = &HC0
+        ESPdata(1) = &H0 'first byte transmitted returns zero...
 
         ESPdata(2) = ESPComand
         ' Only the low 16 bits of dLen reach the frame. A length of 65536 or more would wrap in
