@@ -1018,11 +1018,11 @@ Module M2
     End Function
     ''' <summary>
     ''' Returns 0 when a header field has an unknown code, and -1 otherwise. That includes files
-    ''' whose first byte is not 0xE9, which leave the form untouched. With mode = False the header
-    ''' is checked but no combo box changes. An empty file throws IndexOutOfRangeException at the
-    ''' first-byte check.
+    ''' whose first byte is not 0xE9, which leave the form untouched. With applyToForm = False the
+    ''' header is checked but no combo box changes. An empty file throws IndexOutOfRangeException at
+    ''' the first-byte check.
     ''' </summary>
-    Public Function ESPOpenFile(ByVal fn As String, Optional mode As Boolean = True) As Integer
+    Public Function ESPOpenFile(ByVal fn As String, Optional applyToForm As Boolean = True) As Integer
         Dim ESPFLash As Byte()
         ESPOpenFile = 0
         Dim hi, low As Byte
@@ -1033,13 +1033,13 @@ Module M2
             'get init params FLASH 4mb, QIO, 40Mhz = type 4 files
             Select Case ESPFLash(2)
                 Case 0 'QIO
-                    If mode = True Then F1.ComboSPIWM.SelectedIndex = 0
+                    If applyToForm = True Then F1.ComboSPIWM.SelectedIndex = 0
                 Case 1 'QOUT
-                    If mode = True Then F1.ComboSPIWM.SelectedIndex = 1
+                    If applyToForm = True Then F1.ComboSPIWM.SelectedIndex = 1
                 Case 2 'DIO
-                    If mode = True Then F1.ComboSPIWM.SelectedIndex = 2
+                    If applyToForm = True Then F1.ComboSPIWM.SelectedIndex = 2
                 Case 3 'DOUT
-                    If mode = True Then F1.ComboSPIWM.SelectedIndex = 3
+                    If applyToForm = True Then F1.ComboSPIWM.SelectedIndex = 3
                 Case Else
                     Exit Function
             End Select
@@ -1052,15 +1052,15 @@ Module M2
             ' (2Mb) selects index 0.
             Select Case hi
                 Case 0 '4Mb
-                    If mode = True Then F1.ComboFlashSize.SelectedIndex = 1
+                    If applyToForm = True Then F1.ComboFlashSize.SelectedIndex = 1
                 Case 1 '2Mb
-                    If mode = True Then F1.ComboFlashSize.SelectedIndex = 0
+                    If applyToForm = True Then F1.ComboFlashSize.SelectedIndex = 0
                 Case 2 '8Mb
-                    If mode = True Then F1.ComboFlashSize.SelectedIndex = 2
+                    If applyToForm = True Then F1.ComboFlashSize.SelectedIndex = 2
                 Case 3 '16Mb
-                    If mode = True Then F1.ComboFlashSize.SelectedIndex = 3
+                    If applyToForm = True Then F1.ComboFlashSize.SelectedIndex = 3
                 Case 4 '32Mb
-                    If mode = True Then F1.ComboFlashSize.SelectedIndex = 4
+                    If applyToForm = True Then F1.ComboFlashSize.SelectedIndex = 4
                 ' Exiting here leaves the SPI mode combo already changed, but the size and speed
                 ' combos keep their old selection.
                 Case Else
@@ -1069,13 +1069,13 @@ Module M2
 
             Select Case low
                 Case 0 '40Mhz
-                    If mode = True Then F1.ComboFlashSpeed.SelectedIndex = 0
+                    If applyToForm = True Then F1.ComboFlashSpeed.SelectedIndex = 0
                 Case 1 '26Mhz
-                    If mode = True Then F1.ComboFlashSpeed.SelectedIndex = 1
+                    If applyToForm = True Then F1.ComboFlashSpeed.SelectedIndex = 1
                 Case 2 '20Mhz
-                    If mode = True Then F1.ComboFlashSpeed.SelectedIndex = 2
+                    If applyToForm = True Then F1.ComboFlashSpeed.SelectedIndex = 2
                 Case &HF '80Mhz
-                    If mode = True Then F1.ComboFlashSpeed.SelectedIndex = 3
+                    If applyToForm = True Then F1.ComboFlashSpeed.SelectedIndex = 3
                 ' Only codes 0, 1, 2 and 0xF are recognised. Any other speed code leaves the mode
                 ' and size combos updated, returns 0, and leaves the speed combo unchanged.
                 Case Else
