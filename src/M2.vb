@@ -32,11 +32,11 @@ Module M2
         Public BlockNumber As UInt32    '<- Data package 
         Public Data1Block As UInt32     '<- byte count in one package
         Public StepAdress As UInt32     '<- address step
-        Public CodeReturn As Byte       '<- NACK error code
-        Public Init As Boolean          '<- Set NACK => INIT
+        Public CodeReturn As Byte       '<- command of the last reply with status 0
+        Public Init As Boolean          '<- a sync reply was accepted
         Public CountInit As Int16       '<- Counter ESP init
         Public OpenFile As String       '<- Name of file to open
-        Public Errors As UInt16         '<- NACK error count
+        Public Errors As UInt16         '<- timeouts counted by ESPSetErrors
         Public TransData() As Byte      '<- Transmit Data to UART
     End Structure
 
